@@ -31,6 +31,12 @@ CREATE TABLE tenpo (
     PRIMARY KEY (kaisya, tenpo)
 );
 
+-- 部門・仕入先・メーカー・季節マスター(自由選択用)
+CREATE TABLE bumon  (cd integer PRIMARY KEY, nm text NOT NULL);
+CREATE TABLE siire  (cd integer PRIMARY KEY, nm text NOT NULL);
+CREATE TABLE maker  (cd bigint  PRIMARY KEY, nm text NOT NULL);
+CREATE TABLE kisetu (cd integer PRIMARY KEY, nm text NOT NULL);
+
 -- 売上明細
 CREATE TABLE urtzm (
     uriymd  integer NOT NULL,
@@ -94,3 +100,8 @@ INSERT INTO sname (kaisya, main, cd, nm) VALUES
 INSERT INTO tenpo (kaisya, tenpo, nm) VALUES
     (1, 1, '本店'),
     (1, 2, '駅前店');
+
+INSERT INTO bumon (cd, nm) VALUES (10, '食品'), (20, '衣料'), (30, '雑貨');
+INSERT INTO siire (cd, nm) VALUES (100, '東京商事'), (200, '大阪物産');
+INSERT INTO maker (cd, nm) VALUES (1000, '山田製作所'), (2000, '川村工業');
+INSERT INTO kisetu (cd, nm) VALUES (1, '春夏'), (2, '秋冬');
