@@ -1,0 +1,71 @@
+Public Class StartTests
+    Inherits ProgramTest
+
+    <Fact>
+    Public Sub StartShowsHeaderAndKeys_AndWritesDefaultScreenDefinition()
+        Dim strCaption As String = Nothing
+        RunProgram(Sub(dlg) strCaption = dlg.Text)
+        Assert.Equal("MT2222客層別売上詳細表", strCaption)
+        Assert.True(IO.File.Exists(ScreenDefinitionFile))
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableScreenDefinition_ShowsMessage90AndEnds()
+        IO.File.WriteAllText(ScreenDefinitionFile, "<XmlData><Xml名称>", ShiftJis)
+        Dim blnShown As Boolean = False
+        ' Under Mono the closed form still raises Shown, which then fails on the missing
+        ' definitions: the program ends either way.
+        Record.Exception(Sub() RunProgram(Sub(dlg) blnShown = True))
+        Assert.False(blnShown)
+        Assert.Equal({"画面定義ファイルが読めません。"}, Messages)
+    End Sub
+End Class
+
+''' <summary>
+''' The program started as a user starts it: its own process, under the test run's display.
+''' </summary>
+Public Class ProcessStartTests
+    Inherits ProgramTest
+
+    Private Shared Function fncXdotool(ByVal strArgs As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim strOut As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return strOut.Trim()
+        End Using
+    End Function
+
+    Private Shared Function fncStart(ByVal strFolder As String) As Process
+        Return Process.Start(New ProcessStartInfo("mono", "MT2222.exe") With {.UseShellExecute = False, .WorkingDirectory = strFolder})
+    End Function
+
+    <Fact>
+    Public Sub StartedProgramOpensDialog_AndF1EndsIt()
+        Using p As Process = fncStart(Application.StartupPath)
+            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name MT2222客層別売上詳細表")
+            fncXdotool("windowfocus --sync " & strWindow.Split(CChar(vbLf))(0))
+            fncXdotool("key F1")
+            Assert.True(p.WaitForExit(30000))
+        End Using
+        Assert.Contains("<Xml担当者>00001</Xml担当者>", IO.File.ReadAllText(SettingsFile, ShiftJis))
+    End Sub
+
+    <Fact>
+    Public Sub WithoutDatabase_ShowsMessageAndEnds()
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "mt2222-nodb")
+        If IO.Directory.Exists(strFolder) Then IO.Directory.Delete(strFolder, True)
+        IO.Directory.CreateDirectory(IO.Path.Combine(strFolder, "INI"))
+        For Each strFile As String In IO.Directory.GetFiles(Application.StartupPath)
+            IO.File.Copy(strFile, IO.Path.Combine(strFolder, IO.Path.GetFileName(strFile)))
+        Next
+        IO.File.WriteAllText(IO.Path.Combine(strFolder, "INI", "初期設定.xml"),
+                             IO.File.ReadAllText(SettingsFile, ShiftJis).Replace("Port=54329", "Port=1"), ShiftJis)
+        Using p As Process = fncStart(strFolder)
+            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name ^MT2222$")
+            fncXdotool("windowfocus --sync " & strWindow.Split(CChar(vbLf))(0))
+            fncXdotool("key Return")
+            Assert.True(p.WaitForExit(30000))
+        End Using
+        Assert.False(IO.File.Exists(IO.Path.Combine(strFolder, "INI", "MT2222_客層売上詳細表.xml")))
+    End Sub
+End Class
