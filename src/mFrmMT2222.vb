@@ -68,7 +68,6 @@ Partial Public Class mFrmMT2222
         Me.BackColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
         Me.ClientSize = New System.Drawing.Size(104, 19)
         Me.ControlBox = False
-        Me.Enabled = False
         Me.ForeColor = System.Drawing.Color.White
         Me.KeyPreview = True
         Me.MaximizeBox = False

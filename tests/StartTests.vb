@@ -28,7 +28,7 @@ Public Class ProcessStartTests
     Inherits ProgramTest
 
     Private Shared Function fncXdotool(ByVal strArgs As String) As String
-        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Using p As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool " & strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
             Dim strOut As String = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
             Return strOut.Trim()
@@ -42,7 +42,7 @@ Public Class ProcessStartTests
     <Fact>
     Public Sub StartedProgramOpensDialog_AndF1EndsIt()
         Using p As Process = fncStart(Application.StartupPath)
-            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name MT2222客層別売上詳細表")
+            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name ""^MT2222[^ ]""")
             fncXdotool("windowfocus --sync " & strWindow.Split(CChar(vbLf))(0))
             fncXdotool("key F1")
             Assert.True(p.WaitForExit(30000))
@@ -61,7 +61,7 @@ Public Class ProcessStartTests
         IO.File.WriteAllText(IO.Path.Combine(strFolder, "INI", "初期設定.xml"),
                              IO.File.ReadAllText(SettingsFile, ShiftJis).Replace("Port=54329", "Port=1"), ShiftJis)
         Using p As Process = fncStart(strFolder)
-            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name ^MT2222$")
+            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name ""^MT2222$""")
             fncXdotool("windowfocus --sync " & strWindow.Split(CChar(vbLf))(0))
             fncXdotool("key Return")
             Assert.True(p.WaitForExit(30000))
