@@ -110,6 +110,7 @@ Partial Public Class mFrmMT2222
         gdtbMain.Columns("ZD_URKEI").DefaultValue = 0
         gdtbMain.Columns.Add("ZD_SORI", GetType(System.Decimal))
         gdtbMain.Columns("ZD_SORI").DefaultValue = 0
+        sub期間列_Set(gdtbMain)
 
     End Sub
 
@@ -128,6 +129,7 @@ Partial Public Class mFrmMT2222
         gdtbkyaku.Columns("D_KYAKU").DefaultValue = 0
         gdtbkyaku.Columns.Add("ZD_KYAKU", GetType(System.Decimal))
         gdtbkyaku.Columns("ZD_KYAKU").DefaultValue = 0
+        sub期間列_Set(gdtbkyaku)
 
     End Sub
 
@@ -146,7 +148,23 @@ Partial Public Class mFrmMT2222
         gdtbTenpoTotal.Columns("D_URKEI").DefaultValue = 0
         gdtbTenpoTotal.Columns.Add("D_SORI", GetType(System.Decimal))
         gdtbTenpoTotal.Columns("D_SORI").DefaultValue = 0
+        sub期間列_Set(gdtbTenpoTotal)
 
+    End Sub
+
+    ''' <summary>
+    ''' 抽出した期間の値は D_/ZD_ 列に集計されるが、週・月次・４半期・年次・期間の CSV は
+    ''' W_/M_/K_/Y_/KK_(前年 ZW_/ZM_/ZK_/ZY_/ZKK_)の列を読むので、D_/ZD_ 列を写す式列を加える
+    ''' </summary>
+    Private Sub sub期間列_Set(ByVal dtb As DataTable)
+        Dim intCnt As Integer = dtb.Columns.Count
+        For Each strKikan As String In New String() {"W_", "M_", "K_", "Y_", "KK_"}
+            For i As Integer = 0 To intCnt - 1
+                If dtb.Columns(i).ColumnName.StartsWith("D_") Or dtb.Columns(i).ColumnName.StartsWith("ZD_") Then
+                    dtb.Columns.Add(dtb.Columns(i).ColumnName.Replace("D_", strKikan), dtb.Columns(i).DataType, dtb.Columns(i).ColumnName)
+                End If
+            Next
+        Next
     End Sub
 
     Private Sub subKyakusouDataTable_Set()
@@ -206,7 +224,6 @@ Partial Public Class mFrmMT2222
                     ' Copied before the form closes.
                     glngIni担当者 = .glngIni担当者
                     .Close()
-                    Me.Close()
 
                     '=================================================================
                     'ﾌﾟﾚﾋﾞｭｰプリント（モデル）
