@@ -578,10 +578,8 @@ Partial Public Class mFrmMT2222
                 Call subMain_Update(intTYpe, ＴＲ)
             End If
 
-        End If
-
-        ' This runs after the overwrite, so when gblnAllTenpo is set it totals into the 99999 row
-        ' of gdtbTenpoTotal.
+        ' This runs after the overwrite and only when gblnAllTenpo is set, so it totals into the
+        ' 99999 row of gdtbTenpoTotal and never adds the row into the store's total twice.
         Select Case intTYpe
             Case 1 '月計
                 Key_N(0) = gItemData.intTenpo
@@ -592,6 +590,8 @@ Partial Public Class mFrmMT2222
                     Call subTenpoTotal_Update(intTYpe, ＴＲ)
                 End If
         End Select
+
+        End If
 
     End Sub
 

@@ -155,8 +155,11 @@ Namespace clsCommDB
                     dlg.DefaultExt = mstrCSV_Write_Filter_Chk.TrimStart("."c)
                     dlg.AddExtension = True
                     dlg.OverwritePrompt = False
+                    ' 書出しフォルダがなければ起動フォルダから(Mono は既定の Desktop がないと保存できない)
                     If mstrCSV_Write_Path <> "" AndAlso System.IO.Directory.Exists(mstrCSV_Write_Path) Then
                         dlg.InitialDirectory = mstrCSV_Write_Path
+                    ElseIf System.IO.Directory.Exists(mstrPATH) Then
+                        dlg.InitialDirectory = mstrPATH
                     End If
                     If dlg.ShowDialog() <> DialogResult.OK Then
                         mintCSV_Write_Status = 2
