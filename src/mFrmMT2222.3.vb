@@ -636,8 +636,7 @@ Partial Public Class mFrmMT2222
         ' True is the default, so an empty gdtbMain writes no rows and still counts as success.
         fncCSV_Write_Item = True
 
-        ' mRow and mstrData are class fields, so the parameterless period routines below can reach
-        ' them. mstrData is cleared for every row.
+        ' Each row's text comes from fncCSV行データ作成, which the report's detail lines use too.
         For Each mRow In gdtbMain.Rows
 
             intLoopIndex = intLoopIndex + 1
@@ -645,37 +644,7 @@ Partial Public Class mFrmMT2222
             gFrmプリント範囲.CntFP.mcntFPintPbar(1) = intLoopIndex
             gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
 
-            mstrData = ""
-
-            ' A store of 99999 marks the store total row. Its store code column is left blank and
-            ' its name column reads 店舗合計. A null TENPO makes CInt throw.
-            If CInt(mRow("TENPO")) = 99999 Then
-                mstrData = mstrData & "," '店舗
-                mstrData = mstrData & "店舗合計" & ","
-            Else
-                mstrData = mstrData & mRow("TENPO").ToString & ","
-                mstrData = mstrData & gFnc店舗名称取得(CInt(mRow("TENPO"))) & "," '店舗名称
-            End If
-
-            ' A null KYKSO makes CInt throw before the name lookup.
-            mstrData = mstrData & mRow("KYKSO").ToString & "," 'クラス
-            mstrData = mstrData & gFnc客層名称取得(CInt(mRow("KYKSO"))) & "," 'クラス名称
-
-            ' With a period value outside 1 to 6, the row holds only the four key columns.
-            Select Case gintRbnFlag2
-                Case 1
-                    Call sub日次CSVﾃﾞｰﾀ設定()
-                Case 2
-                    Call sub週CSVﾃﾞｰﾀ設定()
-                Case 3
-                    Call sub月次CSVﾃﾞｰﾀ設定()
-                Case 4
-                    Call sub4半期CSVﾃﾞｰﾀ設定()
-                Case 5
-                    Call sub年次CSVﾃﾞｰﾀ設定()
-                Case 6
-                    Call sub期間CSVﾃﾞｰﾀ設定()
-            End Select
+            mstrData = fncCSV行データ作成(mRow)
 
             ' Each row is written as soon as it is built. The first failure shows message 20 and
             ' stops, and rows already written stay in the file.

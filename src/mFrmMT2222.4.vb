@@ -3,6 +3,50 @@ Imports MT2222.ModMT2222_Main
 Partial Public Class mFrmMT2222
     Inherits System.Windows.Forms.Form
 
+#Region "CSV行データ作成"
+    ''' <summary>
+    ''' Builds the CSV text of one gdtbMain row: the four key columns, then the period's figures,
+    ''' each followed by a comma. The CSV writer and the report's detail lines both use it.
+    ''' mRow and mstrData are class fields, so the parameterless period routines can reach them.
+    ''' </summary>
+    Public Function fncCSV行データ作成(ByVal dRow As DataRow) As String
+        mRow = dRow
+        mstrData = ""
+
+        ' A store of 99999 marks the store total row. Its store code column is left blank and
+        ' its name column reads 店舗合計. A null TENPO makes CInt throw.
+        If CInt(mRow("TENPO")) = 99999 Then
+            mstrData = mstrData & "," '店舗
+            mstrData = mstrData & "店舗合計" & ","
+        Else
+            mstrData = mstrData & mRow("TENPO").ToString & ","
+            mstrData = mstrData & gFnc店舗名称取得(CInt(mRow("TENPO"))) & "," '店舗名称
+        End If
+
+        ' A null KYKSO makes CInt throw before the name lookup.
+        mstrData = mstrData & mRow("KYKSO").ToString & "," 'クラス
+        mstrData = mstrData & gFnc客層名称取得(CInt(mRow("KYKSO"))) & "," 'クラス名称
+
+        ' With a period value outside 1 to 6, the row holds only the four key columns.
+        Select Case gintRbnFlag2
+            Case 1
+                Call sub日次CSVﾃﾞｰﾀ設定()
+            Case 2
+                Call sub週CSVﾃﾞｰﾀ設定()
+            Case 3
+                Call sub月次CSVﾃﾞｰﾀ設定()
+            Case 4
+                Call sub4半期CSVﾃﾞｰﾀ設定()
+            Case 5
+                Call sub年次CSVﾃﾞｰﾀ設定()
+            Case 6
+                Call sub期間CSVﾃﾞｰﾀ設定()
+        End Select
+
+        Return mstrData
+    End Function
+#End Region
+
 #Region "日次CSVﾃﾞｰﾀ設定"
     ''' <summary>
     ''' Appends the daily fields for the store and customer group in mRow to mstrData, each followed

@@ -95,6 +95,9 @@ Public Module ProgramDriver
         Dim objError As Exception = Nothing
         Messages.Clear()
         mHandled.Clear()
+        ' A fresh start of the process: the module's definition arrays as declared.
+        ReDim gudt項目Data(23), gudtCommandData(5), gudtチェックボックス項目Data(2), gudtラジオボックス項目Data(3), gudt帳票ヘッダー項目Data(4)
+        gintRbnFlag2 = 0
         subObject_Create()
         Dim frm As New mFrmMT2222
         Dim dlg As Frmプリント範囲.mFrmプリント範囲 = gFrmプリント範囲
@@ -166,7 +169,8 @@ Public Module ProgramDriver
                                 cbo.Text = SaveAs
                             End If
                         Next
-                        CType(f.AcceptButton, Button).PerformClick()
+                        ' Pressed after this tick, so a box the dialog raises is answered by the next one.
+                        f.BeginInvoke(New MethodInvoker(AddressOf CType(f.AcceptButton, Button).PerformClick))
                     End If
                 Case Else
                     Dim i As Integer = mAnswers.FindIndex(Function(a) a.Key.IsInstanceOfType(f))
