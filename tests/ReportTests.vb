@@ -99,7 +99,12 @@ Public Class ReportTests
             Threading.Thread.Sleep(500)
         Next
         Assert.NotNull(strFile)
-        Threading.Thread.Sleep(500)
+        ' cups-pdf may still be writing it: wait until its size stops changing.
+        Dim lngSize As Long = -1
+        While lngSize <> New IO.FileInfo(strFile).Length
+            lngSize = New IO.FileInfo(strFile).Length
+            Threading.Thread.Sleep(1000)
+        End While
         Dim lstLines() As String = PdfLines(strFile)
         Assert.Contains("月次 2025/06/01 ～ 2025/06/30", lstLines)
         Assert.Equal(lstCsv.Select(AddressOf AsPdfLine), lstLines.Where(Function(s) lstCsv.Select(AddressOf AsPdfLine).Contains(s)))
