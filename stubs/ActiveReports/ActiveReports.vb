@@ -240,15 +240,6 @@ Namespace ActiveReports
             End Set
         End Property
 
-        ''' <summary>
-        ''' 表示中のページ（0 から）
-        ''' </summary>
-        Public ReadOnly Property CurrentPage As Integer
-            Get
-                Return mintPage
-            End Get
-        End Property
-
         Private Sub subPage(ByVal intPage As Integer)
             mintPage = Math.Max(0, Math.Min(intPage, mdoc.Pages.Count - 1))
             mlbl頁.Text = (mintPage + 1) & " / " & mdoc.Pages.Count

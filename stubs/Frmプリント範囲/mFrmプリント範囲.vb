@@ -308,7 +308,7 @@ Namespace Frmプリント範囲
             MyBase.OnShown(e)
             ' 自由選択の項目はマスターを読んでおく（全件選択）
             For Each intItem As Integer In New Integer() {1, 6, 7, 8, 19}
-                If fnc自由選択項目(intItem) AndAlso Not fnc自由選択Form(intItem).mbln読込済 Then
+                If fnc自由選択項目(intItem) Then
                     sub自由選択_読込(fnc自由選択Form(intItem))
                 End If
             Next
@@ -515,21 +515,23 @@ Namespace Frmプリント範囲
         ''' 店舗マスターを読み込む（まだの時）
         ''' </summary>
         Public Sub Sub店舗自由選択()
-            If Not gFrm店舗選択.mbln読込済 Then
-                sub自由選択_読込(gFrm店舗選択)
-            End If
+            sub自由選択_読込(gFrm店舗選択)
         End Sub
 
         ''' <summary>
         ''' 季節マスターを読み込む（まだの時）
         ''' </summary>
         Public Sub Sub季節自由選択()
-            If Not gFrm季節選択.mbln読込済 Then
-                sub自由選択_読込(gFrm季節選択)
-            End If
+            sub自由選択_読込(gFrm季節選択)
         End Sub
 
+        ''' <summary>
+        ''' 選択画面のマスターを読み込む（まだの時）
+        ''' </summary>
         Private Sub sub自由選択_読込(ByVal frm As mFrm自由選択)
+            If frm.mbln読込済 Then
+                Exit Sub
+            End If
             frm.mcnnMate = mcnnMate
             frm.mintKaisya = CInt(gobjCommDB.Xml初期設定.Xml会社)
             frm.sub読込()
@@ -560,9 +562,7 @@ Namespace Frmプリント範囲
         Private Sub sub自由選択_Show(ByVal intItem As Integer)
             Dim frm As mFrm自由選択 = fnc自由選択Form(intItem)
             mbln自由選択中 = True
-            If Not frm.mbln読込済 Then
-                sub自由選択_読込(frm)
-            End If
+            sub自由選択_読込(frm)
             frm.sub選択_Show(Me)
             Me.SelectNextControl(mtxtFrom(intItem), True, True, False, True)
             mbln自由選択中 = False
