@@ -52,9 +52,11 @@ Public Class mFrmRptPrint
     End Sub
 
     Private Sub mFrmRptPrint_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
-        ' 印刷・ＰＤＦは Load で出力し終えているので閉じる（Mono は Load 中の Close で閉じない）
+        ' 印刷・ＰＤＦは Load で出力し終えているので閉じる（Mono は Load 中の Close で閉じず、
+        ' 条件画面がアクティブな間は Close を受け付けないので、DialogResult を決めて隠す）
         If gintPrintType <> 1 Then
-            Me.Close()
+            Me.DialogResult = DialogResult.OK
+            Me.Hide()
         End If
     End Sub
 

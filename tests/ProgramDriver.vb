@@ -192,6 +192,27 @@ Public Module ProgramDriver
             .Invoke(dlg, New Object() {New KeyEventArgs(key)})
     End Sub
 
+    ''' <summary>Runs xdotool on the test run's display and returns what it printed.</summary>
+    Public Function fncXdotool(ByVal strArgs As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool " & strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim strOut As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return strOut.Trim()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Gives a form the display's keyboard focus, as a person's click does where a window
+    ''' manager runs, and waits until it is the active form.
+    ''' </summary>
+    Public Sub FocusForm(ByVal frm As Form)
+        fncXdotool("windowfocus --sync " & frm.Handle.ToString())
+        Dim dtmLimit As Date = Now.AddSeconds(10)
+        While Form.ActiveForm IsNot frm AndAlso Now < dtmLimit
+            Application.DoEvents()
+        End While
+    End Sub
+
     ''' <summary>
     ''' Types text into a box and moves the focus on, so its leave check runs.
     ''' </summary>

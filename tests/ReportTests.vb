@@ -82,12 +82,19 @@ Public Class ReportTests
         Dim dtmStart As Date = Now.AddSeconds(-1)
         Dim lstCsv() As String = Nothing
         Dim strMsg As String = Nothing
+        Dim blnFocus As Boolean
         RunProgram(Sub(dlg)
                        lstCsv = CsvRows(dlg)
+                       ' As when a person presses the key: the dialog is the active form.
+                       FocusForm(dlg)
+                       Assert.Same(dlg, Form.ActiveForm)
                        Press(dlg, Keys.F6)
                        strMsg = dlg.CntFP.mcntFPstrMsg
+                       ' Keys reach the dialog only through a control of it that has the focus.
+                       blnFocus = dlg.ContainsFocus
                    End Sub)
         Assert.Equal("印刷が終了しました。", strMsg)
+        Assert.True(blnFocus)
 
         Dim strFile As String = Nothing
         For i As Integer = 1 To 60

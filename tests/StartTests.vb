@@ -27,14 +27,6 @@ End Class
 Public Class ProcessStartTests
     Inherits ProgramTest
 
-    Private Shared Function fncXdotool(ByVal strArgs As String) As String
-        Using p As Process = Process.Start(New ProcessStartInfo("timeout", "30 xdotool " & strArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-            Dim strOut As String = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return strOut.Trim()
-        End Using
-    End Function
-
     Private Shared Function fncStart(ByVal strFolder As String) As Process
         Return Process.Start(New ProcessStartInfo("mono", "MT2222.exe") With {.UseShellExecute = False, .WorkingDirectory = strFolder})
     End Function
