@@ -20,8 +20,6 @@ Partial Public Class mFrmMT2222
 
         mstrData = mstrData & mRow.Item("Y_KOSU").ToString & ","
 
-        ' Later read as the divisor for sales per customer. It stays 0 whenever the value below is
-        ' not computed, and that zero output is what the division check relies on.
         decCanBaiKyaku = 0
 
         Key(0) = mRow.Item("TENPO")
@@ -51,8 +49,6 @@ Partial Public Class mFrmMT2222
                 変換後小数第一位切捨 = Fix(変換後)
                 変換後 = CDec(変換後小数第一位切捨 / 10)
                 mstrData = mstrData & Format(変換後, "#######0.0") & ","
-                ' This is the truncated value, so sales per customer below divides by 3.0 rather
-                ' than 3.083.
                 decCanBaiKyaku = CDec(変換後)
 
             End If
@@ -160,14 +156,14 @@ Partial Public Class mFrmMT2222
         End If
 
 
-        '売上額÷1人当り客数
+        '売上額÷売上数量
         If CDec(mRow.Item("Y_URKEI")) = 0 Or _
-          decCanBaiKyaku = 0 Then
+          CDec(mRow.Item("Y_KOSU")) = 0 Then
             mstrData = mstrData & "0" & ","
 
         Else
-            ' Divides by the one-decimal value from above. For example, 9000 / 3.0 gives 3000.
-            mstrData = mstrData & Fix(CDec(mRow.Item("Y_URKEI")) / decCanBaiKyaku) & ","
+            ' Divides by the item count. For example, 9000 / 37 gives 243.
+            mstrData = mstrData & Fix(CDec(mRow.Item("Y_URKEI")) / CDec(mRow.Item("Y_KOSU"))) & ","
 
 
         End If
@@ -389,13 +385,13 @@ Partial Public Class mFrmMT2222
 
         End If
 
-        '売上額÷1人当り客数
+        '売上額÷売上数量
         If CDec(mRow.Item("KK_URKEI")) = 0 Or _
-          decCanBaiKyaku = 0 Then
+          CDec(mRow.Item("KK_KOSU")) = 0 Then
             mstrData = mstrData & "0" & ","
 
         Else
-            mstrData = mstrData & Fix(CDec(mRow.Item("KK_URKEI")) / decCanBaiKyaku) & ","
+            mstrData = mstrData & Fix(CDec(mRow.Item("KK_URKEI")) / CDec(mRow.Item("KK_KOSU"))) & ","
 
         End If
 

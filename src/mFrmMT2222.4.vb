@@ -92,8 +92,6 @@ Partial Public Class mFrmMT2222
                 ldecCalc = ldecCalc2 / 10
 
                 mstrData = mstrData & Format(ldecCalc, "#######0.0") & ","
-                ' The cut value is kept so the sales field further down divides by the same figure
-                ' that was written: 9000 / 3.0 = 3000.
                 ldecCalc6 = ldecCalc
             End If
         End If
@@ -171,10 +169,10 @@ Partial Public Class mFrmMT2222
             mstrData = mstrData & Fix(CDec(mRow("D_URKEI")) / ldecURI_Taisyo) & ","
         End If
 
-        If CDec(mRow("D_URKEI")) = 0 Or ldecCalc6 = 0 Then               '変数の値０
+        If CDec(mRow("D_URKEI")) = 0 Or CDec(mRow("D_KOSU")) = 0 Then               '変数の値０
             mstrData = mstrData & "0,"
         Else
-            mstrData = mstrData & Fix(CDec(mRow("D_URKEI")) / ldecCalc6) & ","
+            mstrData = mstrData & Fix(CDec(mRow("D_URKEI")) / CDec(mRow("D_KOSU"))) & ","
         End If
 
         keyTenpo(0) = mRow("TENPO")
@@ -256,8 +254,7 @@ Partial Public Class mFrmMT2222
                 ldecCalc = 0
                 Dim ldecCalc2 As Decimal
                 ldecCalc2 = 0
-                ' Same one-decimal truncation as the daily items per customer. The cut value is
-                ' reused for the weekly sales field.
+                ' Same one-decimal truncation as the daily items per customer.
                 ldecCalc = CDec(mRow("W_KOSU")) / CDec(lRowKyaku("W_KYAKU")) * 10
                 ldecCalc2 = Fix(ldecCalc)
                 ldecCalc = ldecCalc2 / 10
@@ -332,10 +329,10 @@ Partial Public Class mFrmMT2222
             mstrData = mstrData & Fix(CDec(mRow("W_URKEI")) / lecURI_Taisyo) & ","
         End If
 
-        If CDec(mRow("W_URKEI")) = 0 Or ldecCalc6 = 0 Then                 '変数の値０
+        If CDec(mRow("W_URKEI")) = 0 Or CDec(mRow("W_KOSU")) = 0 Then                 '変数の値０
             mstrData = mstrData & "0,"
         Else
-            mstrData = mstrData & Fix(CDec(mRow("W_URKEI")) / ldecCalc6) & ","
+            mstrData = mstrData & Fix(CDec(mRow("W_URKEI")) / CDec(mRow("W_KOSU"))) & ","
         End If
 
         keyTenpo(0) = mRow("TENPO")

@@ -42,8 +42,6 @@ Partial Public Class mFrmMT2222
             dblPER_FIX = Fix(dblPER)
             dblPER = dblPER_FIX / 10
             mstrData = mstrData & Format(dblPER, "#######0.0") & ","
-            ' d_KOSU keeps the cut value and is used as the divisor for sales per item below. It
-            ' stays 0 whenever this field is written as 0.
             d_KOSU = dblPER
         End If
 
@@ -127,12 +125,12 @@ Partial Public Class mFrmMT2222
             mstrData = mstrData & Fix(CDec(mRow("M_URKEI")) / Kyaku_count) & ","
         End If
 
-        If CDec(mRow("M_URKEI")) = 0 Or d_KOSU = 0 Then
+        If CDec(mRow("M_URKEI")) = 0 Or CDec(mRow("M_KOSU")) = 0 Then
             mstrData = mstrData & "0" & ","
         Else
-            ' Sales is divided by the cut items-per-customer figure, not by the item count. For
-            ' example, 120000 / 4.2 = 28571 after Fix. A zero d_KOSU writes 0 instead of dividing.
-            mstrData = mstrData & Fix(CDec(mRow("M_URKEI")) / d_KOSU) & ","
+            ' Sales per item (点単価) is sales divided by the item count, cut to a whole number. For
+            ' example, 120000 / 257 = 466.9, which gives 466.
+            mstrData = mstrData & Fix(CDec(mRow("M_URKEI")) / CDec(mRow("M_KOSU"))) & ","
         End If
 
         Ndata(0) = mRow("TENPO")                          '今回キーの店、条件項目をセット
@@ -284,10 +282,10 @@ Partial Public Class mFrmMT2222
             mstrData = mstrData & Fix(CDec(mRow("K_URKEI")) / Kyaku_count) & ","
         End If
 
-        If CDec(mRow("K_URKEI")) = 0 Or d_KOSU = 0 Then
+        If CDec(mRow("K_URKEI")) = 0 Or CDec(mRow("K_KOSU")) = 0 Then
             mstrData = mstrData & "0" & ","
         Else
-            mstrData = mstrData & Fix(CDec(mRow("K_URKEI")) / d_KOSU) & ","
+            mstrData = mstrData & Fix(CDec(mRow("K_URKEI")) / CDec(mRow("K_KOSU"))) & ","
         End If
 
         Ndata(0) = mRow("TENPO")                          '今回キーの店、条件項目をセット

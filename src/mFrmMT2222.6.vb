@@ -217,6 +217,7 @@ Partial Public Class mFrmMT2222
                 Case Ｆ.設定               ' 条件設定 
                     WF_設定 = New FrmMT2222_設定
                     WF_設定.ShowDialog()
+                    WF_設定.Dispose()
                     WF_設定 = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
@@ -234,6 +235,7 @@ Partial Public Class mFrmMT2222
                             ' 1 marks preview, 2 print and 3 PDF output.
                             gintPrintType = 1
                             FrmPrint.ShowDialog()
+                            FrmPrint.Dispose()
                             FrmPrint = Nothing
                         End If
                     End If
@@ -256,6 +258,7 @@ Partial Public Class mFrmMT2222
                             ' Forces a repaint so the message shows before ShowDialog blocks.
                             gFrmプリント範囲.CntFP.Refresh()  '再描画
                             FrmPrint.ShowDialog()
+                            FrmPrint.Dispose()
                             FrmPrint = Nothing
                             With gobjCommDB
                                 If .FncGET_MSG(25, 25) = True Then
@@ -284,6 +287,7 @@ Partial Public Class mFrmMT2222
                             If intPDFFileCheck = 0 Then
                                 gintPrintType = 3
                                 FrmPrint.ShowDialog()
+                                FrmPrint.Dispose()
                                 FrmPrint = Nothing
                             End If
                         Else

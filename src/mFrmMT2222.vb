@@ -216,7 +216,8 @@ Partial Public Class mFrmMT2222
         mstrCommand = Command()                                           'コマンドライン変数設定
 
         ' This must run before the system master and Shown code, which read gudt項目Data and
-        ' mXml画面定義. Both branches end in subXml_to_項目Data, whether or not the file exists.
+        ' mXml画面定義. It fills them from the file or the defaults, or ends the program when the
+        ' file can't be read.
         Call subXml_画面定義_Read()
 
 
@@ -477,7 +478,7 @@ Partial Public Class mFrmMT2222
                 Call subXml_to_項目Data()
             Catch ex As Exception
                 With gobjCommDB
-                    ' The form is closed whether or not message 90/90 is found; the message box
+                    ' The program ends whether or not message 90/90 is found; the message box
                     ' appears only when the lookup succeeds.
                     If .FncGET_MSG(90, 90) Then
                         MsgBox(.mstrMsg_1)
@@ -485,6 +486,7 @@ Partial Public Class mFrmMT2222
                 End With
                 sr.Close()
                 Me.Close()
+                End
             End Try
         Else
             Call subXML_NoFile()

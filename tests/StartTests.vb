@@ -8,17 +8,6 @@ Public Class StartTests
         Assert.Equal("MT2222客層別売上詳細表", strCaption)
         Assert.True(IO.File.Exists(ScreenDefinitionFile))
     End Sub
-
-    <Fact>
-    Public Sub UnreadableScreenDefinition_ShowsMessage90AndEnds()
-        IO.File.WriteAllText(ScreenDefinitionFile, "<XmlData><Xml名称>", ShiftJis)
-        Dim blnShown As Boolean = False
-        ' Under Mono the closed form still raises Shown, which then fails on the missing
-        ' definitions: the program ends either way.
-        Record.Exception(Sub() RunProgram(Sub(dlg) blnShown = True))
-        Assert.False(blnShown)
-        Assert.Equal({"画面定義ファイルが読めません。"}, Messages)
-    End Sub
 End Class
 
 ''' <summary>
@@ -40,6 +29,20 @@ Public Class ProcessStartTests
             Assert.True(p.WaitForExit(30000))
         End Using
         Assert.Contains("<Xml担当者>00001</Xml担当者>", IO.File.ReadAllText(SettingsFile, ShiftJis))
+    End Sub
+
+    <Fact>
+    Public Sub UnreadableScreenDefinition_ShowsMessage90AndEnds()
+        IO.File.WriteAllText(ScreenDefinitionFile, "<XmlData><Xml名称>", ShiftJis)
+        Using p As Process = fncStart(Application.StartupPath)
+            ' Message 90 is the only window; the program ends cleanly once it is answered.
+            Dim strWindow As String = fncXdotool("search --sync --onlyvisible --name ""^MT2222$""")
+            fncXdotool("windowfocus --sync " & strWindow.Split(CChar(vbLf))(0))
+            fncXdotool("key Return")
+            Assert.True(p.WaitForExit(30000))
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Assert.Equal("<XmlData><Xml名称>", IO.File.ReadAllText(ScreenDefinitionFile, ShiftJis))
     End Sub
 
     <Fact>
