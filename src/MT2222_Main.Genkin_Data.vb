@@ -11,7 +11,6 @@ Partial Public Class mFrmMT2222
 
         Dim decYKaikinKyaku As Decimal
         Dim decZYKaikinKyaku As Decimal
-        Dim decCanBaiKyaku As Decimal
         ' Rows.Find takes key values in primary key column order, so index 0 is TENPO and index 1
         ' is KYKSO.
         Dim Key() As Object = New Object(1) {}
@@ -20,7 +19,6 @@ Partial Public Class mFrmMT2222
 
         mstrData = mstrData & mRow.Item("Y_KOSU").ToString & ","
 
-        decCanBaiKyaku = 0
 
         Key(0) = mRow.Item("TENPO")
         Key(1) = mRow.Item("KYKSO")
@@ -29,14 +27,12 @@ Partial Public Class mFrmMT2222
 
         If ＴＲ Is Nothing Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            decCanBaiKyaku = 0
         Else
             ' Or evaluates both sides, so both columns must convert to Decimal even when the first
             ' is zero.
             If CDec(mRow.Item("Y_KOSU")) = 0 Or _
                CDec(ＴＲ.Item("Y_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "#######0.0") & ","
-                decCanBaiKyaku = 0
             Else
 
                 ' The value is truncated, not rounded, to one decimal. For example, 37 / 12 * 10 =
@@ -49,7 +45,6 @@ Partial Public Class mFrmMT2222
                 変換後小数第一位切捨 = Fix(変換後)
                 変換後 = CDec(変換後小数第一位切捨 / 10)
                 mstrData = mstrData & Format(変換後, "#######0.0") & ","
-                decCanBaiKyaku = CDec(変換後)
 
             End If
         End If
@@ -259,14 +254,12 @@ Partial Public Class mFrmMT2222
 
         Dim decYKaikinKyaku As Decimal
         Dim decZYKaikinKyaku As Decimal
-        Dim decCanBaiKyaku As Decimal
         Dim Key() As Object = New Object(1) {}
         Dim Key_N() As Object = New Object(0) {}
         Dim ＴＲ As DataRow
 
         mstrData = mstrData & mRow.Item("KK_KOSU").ToString & ","
 
-        decCanBaiKyaku = 0
 
         Key(0) = mRow.Item("TENPO")
         Key(1) = mRow.Item("KYKSO")
@@ -275,12 +268,10 @@ Partial Public Class mFrmMT2222
 
         If ＴＲ Is Nothing Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            decCanBaiKyaku = 0
         Else
             If CDec(mRow.Item("KK_KOSU")) = 0 Or _
                CDec(ＴＲ.Item("KK_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "#######0.0") & ","
-                decCanBaiKyaku = 0
             Else
 
                 Dim 変換後 As Decimal = 0
@@ -291,7 +282,6 @@ Partial Public Class mFrmMT2222
                 変換後小数第一位切捨 = Fix(変換後)
                 変換後 = CDec(変換後小数第一位切捨 / 10)
                 mstrData = mstrData & Format(変換後, "#######0.0") & ","
-                decCanBaiKyaku = CDec(変換後)
 
             End If
         End If

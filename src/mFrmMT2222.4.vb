@@ -59,11 +59,9 @@ Partial Public Class mFrmMT2222
         Dim Key(1) As Object
         Dim keyTenpo(0) As Object
         Dim lRowKyaku As DataRow
-        Dim ldecCalc6 As Decimal
         ' The columns read with CDec below must not hold DBNull, or CDec throws.
         mstrData = mstrData & mRow("D_KOSU").ToString & ","
 
-        ldecCalc6 = 0
 
         Key(0) = mRow("TENPO")
         Key(1) = mRow("KYKSO")
@@ -73,13 +71,11 @@ Partial Public Class mFrmMT2222
         ' A missing lookup row still writes a zero field, so every later column stays in place.
         If lRowKyaku Is Nothing Then                                        '変数部分なし
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            ldecCalc6 = 0
         Else
             ' Both operands are checked because Decimal division by zero throws. A zero numerator
             ' would give 0 anyway, so the output is the same.
             If CDec(mRow("D_KOSU")) = 0 Or CDec(lRowKyaku("D_KYAKU")) = 0 Then         '変数の値０
                 mstrData = mstrData & Format(0, "#######0.0") & ","
-                ldecCalc6 = 0
             Else
                 Dim ldecCalc As Decimal
                 ldecCalc = 0
@@ -92,7 +88,6 @@ Partial Public Class mFrmMT2222
                 ldecCalc = ldecCalc2 / 10
 
                 mstrData = mstrData & Format(ldecCalc, "#######0.0") & ","
-                ldecCalc6 = ldecCalc
             End If
         End If
 
@@ -234,21 +229,17 @@ Partial Public Class mFrmMT2222
         Dim Key(1) As Object
         Dim keyTenpo(0) As Object
         Dim lRowKyaku As DataRow
-        Dim ldecCalc6 As Decimal
         mstrData = mstrData & mRow("W_KOSU").ToString & ","
 
-        ldecCalc6 = 0
 
         Key(0) = mRow("TENPO")
         Key(1) = mRow("KYKSO")
         lRowKyaku = gdtbkyaku.Rows.Find(Key)
         If lRowKyaku Is Nothing Then                                        '変数部分なし
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            ldecCalc6 = 0
         Else
             If CDec(mRow("W_KOSU")) = 0 Or CDec(lRowKyaku("W_KYAKU")) = 0 Then         '変数の値０
                 mstrData = mstrData & Format(0, "#######0.0") & ","
-                ldecCalc6 = 0
             Else
                 Dim ldecCalc As Decimal
                 ldecCalc = 0
@@ -260,7 +251,6 @@ Partial Public Class mFrmMT2222
                 ldecCalc = ldecCalc2 / 10
 
                 mstrData = mstrData & Format(ldecCalc, "#######0.0") & ","
-                ldecCalc6 = ldecCalc
             End If
         End If
 

@@ -12,11 +12,9 @@ Partial Public Class mFrmMT2222
         Dim Kyaku_count_zen As Decimal
         Dim Tdata(1) As Object
         Dim Ndata(0) As Object
-        Dim d_KOSU As Decimal
 
 
         mstrData = mstrData & mRow("M_KOSU").ToString & ","
-        d_KOSU = 0
 
 
         Tdata(0) = mRow("TENPO")
@@ -29,10 +27,8 @@ Partial Public Class mFrmMT2222
         ' by zero would throw.
         If Kei_Row Is Nothing Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            d_KOSU = 0
         ElseIf CDec(mRow("M_KOSU")) = 0 Or CDec(Kei_Row.Item("M_KYAKU")) = 0 Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            d_KOSU = 0
         Else
             Dim dblPER As Decimal = 0
             Dim dblPER_FIX As Decimal = 0
@@ -42,7 +38,6 @@ Partial Public Class mFrmMT2222
             dblPER_FIX = Fix(dblPER)
             dblPER = dblPER_FIX / 10
             mstrData = mstrData & Format(dblPER, "#######0.0") & ","
-            d_KOSU = dblPER
         End If
 
         Ndata(0) = mRow("TENPO")             '今回キーの店、条件項目をセット
@@ -189,9 +184,7 @@ Partial Public Class mFrmMT2222
         Dim Kyaku_count_zen As Decimal
         Dim Tdata(1) As Object
         Dim Ndata(0) As Object
-        Dim d_KOSU As Decimal
         mstrData = mstrData & mRow("K_KOSU").ToString & ","
-        d_KOSU = 0
 
         Tdata(0) = mRow("TENPO")
         Tdata(1) = mRow("KYKSO")
@@ -199,10 +192,8 @@ Partial Public Class mFrmMT2222
 
         If Kei_Row Is Nothing Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            d_KOSU = 0
         ElseIf CDec(mRow("K_KOSU")) = 0 Or CDec(Kei_Row.Item("K_KYAKU")) = 0 Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
-            d_KOSU = 0
         Else
             Dim dblPER As Decimal = 0
             Dim dblPER_FIX As Decimal = 0
@@ -212,7 +203,6 @@ Partial Public Class mFrmMT2222
             dblPER_FIX = Fix(dblPER)
             dblPER = dblPER_FIX / 10
             mstrData = mstrData & Format(dblPER, "#######0.0") & ","
-            d_KOSU = dblPER
         End If
 
         Ndata(0) = mRow("TENPO")             '今回キーの店、条件項目をセット
