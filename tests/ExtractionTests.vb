@@ -2,8 +2,8 @@ Imports System.Linq
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' F8 ＣＳＶ: the extraction of both years (issue 4) and the filters of the screen definition's
-''' items (issue 7), through the program's own code against the stand-in database.
+''' F8 ＣＳＶ: the extraction of both years and the filters of the screen definition's items,
+''' through the program's own code against the stand-in database.
 ''' </summary>
 Public Class ExtractionTests
     Inherits ProgramTest

@@ -2,7 +2,7 @@ Imports System.Linq
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' F5 表示, F6 即印字, F7 ＰＤＦ (issue 5): the report that mFrmRptPrint makes from the extraction,
+''' F5 表示, F6 即印字, F7 ＰＤＦ: the report that mFrmRptPrint makes from the extraction,
 ''' whose detail lines are the CSV rows of the same data.
 ''' </summary>
 Public Class ReportTests
