@@ -162,8 +162,6 @@ Partial Public Class mFrmMT2222
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
-        Dim strPDFFilenm As String
-        strPDFFilenm = gobjCommDB.mstrCSV_Write_File_Name
         intRtn = gobjCommDB.mintCSV_Write_Status
 
         ' Statuses 0, 1 and 2 each show their own message, and any other status shows the error

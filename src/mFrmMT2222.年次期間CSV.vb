@@ -10,7 +10,6 @@ Partial Public Class mFrmMT2222
     Public Sub sub年次CSVﾃﾞｰﾀ設定()
 
         Dim decYKaikinKyaku As Decimal
-        Dim decZYKaikinKyaku As Decimal
         ' Rows.Find takes key values in primary key column order, so index 0 is TENPO and index 1
         ' is KYKSO.
         Dim Key() As Object = New Object(1) {}
@@ -83,13 +82,11 @@ Partial Public Class mFrmMT2222
         If ＴＲ Is Nothing Then
             mstrData = mstrData & "0" & ","
             decYKaikinKyaku = 0
-            decZYKaikinKyaku = 0
         Else
             mstrData = mstrData & CDec(ＴＲ.Item("Y_KYAKU")) & ","
             ' This assignment relies on implicit Object to Decimal conversion, so the column must
             ' hold a number.
             decYKaikinKyaku = ＴＲ.Item("Y_KYAKU")
-            decZYKaikinKyaku = ＴＲ.Item("ZY_KYAKU")
 
         End If
 
@@ -253,7 +250,6 @@ Partial Public Class mFrmMT2222
     Public Sub sub期間CSVﾃﾞｰﾀ設定()
 
         Dim decYKaikinKyaku As Decimal
-        Dim decZYKaikinKyaku As Decimal
         Dim Key() As Object = New Object(1) {}
         Dim Key_N() As Object = New Object(0) {}
         Dim ＴＲ As DataRow
@@ -315,11 +311,9 @@ Partial Public Class mFrmMT2222
         If ＴＲ Is Nothing Then
             mstrData = mstrData & "0" & ","
             decYKaikinKyaku = 0
-            decZYKaikinKyaku = 0
         Else
             mstrData = mstrData & CDec(ＴＲ.Item("KK_KYAKU")) & ","
             decYKaikinKyaku = ＴＲ.Item("KK_KYAKU")
-            decZYKaikinKyaku = ＴＲ.Item("ZKK_KYAKU")
 
         End If
 
@@ -478,23 +472,17 @@ Partial Public Class mFrmMT2222
         '**　機能　：　gudtOutTable_1のデータをdtbMainテーブルに集計
         '***************************************************************************************************
 
-        Dim wfrm As Frm集計明細.mFrm集計明細
-
         Dim intrcnt As Integer
         Dim inti As Integer
 
-        wfrm = gFrm集計明細
-        intrcnt = wfrm.gudtOutTable_1.Rows.Count
+        intrcnt = gFrm集計明細.gudtOutTable_1.Rows.Count
 
         For inti = 0 To intrcnt - 1
 
             '明細表データ１行目からセット
-            Call subRowData_Syori(intType, wfrm.gudtOutTable_1.Rows(inti))
+            Call subRowData_Syori(intType, gFrm集計明細.gudtOutTable_1.Rows(inti))
 
         Next
-
-        ' This only clears the local reference. The form itself is left as it is.
-        wfrm = Nothing
 
     End Sub
 

@@ -55,7 +55,6 @@ Partial Public Class mFrmMT2222
     ''' </summary>
     Public Sub sub日次CSVﾃﾞｰﾀ設定()
         Dim ldecURI_Taisyo As Decimal
-        Dim ldecURI_Zenn As Decimal
         Dim Key(1) As Object
         Dim keyTenpo(0) As Object
         Dim lRowKyaku As DataRow
@@ -119,11 +118,9 @@ Partial Public Class mFrmMT2222
         If lRowKyaku Is Nothing Then                                        '変数部分なし
             mstrData = mstrData & "0,"
             ldecURI_Taisyo = 0
-            ldecURI_Zenn = 0
         Else
             mstrData = mstrData & CDec(lRowKyaku("D_KYAKU")) & ","
             ldecURI_Taisyo = CDec(lRowKyaku("D_KYAKU"))
-            ldecURI_Zenn = CDec(lRowKyaku("ZD_KYAKU"))
         End If
 
         Key(0) = mRow("TENPO")
@@ -225,7 +222,6 @@ Partial Public Class mFrmMT2222
     ''' </summary>
     Public Sub sub週CSVﾃﾞｰﾀ設定()
         Dim lecURI_Taisyo As Decimal
-        Dim lecURI_Zenn As Decimal
         Dim Key(1) As Object
         Dim keyTenpo(0) As Object
         Dim lRowKyaku As DataRow
@@ -278,11 +274,9 @@ Partial Public Class mFrmMT2222
         If lRowKyaku Is Nothing Then                                        '変数部分なし
             mstrData = mstrData & "0,"
             lecURI_Taisyo = 0
-            lecURI_Zenn = 0
         Else
             mstrData = mstrData & CDec(lRowKyaku("W_KYAKU")) & ","
             lecURI_Taisyo = CDec(lRowKyaku("W_KYAKU"))
-            lecURI_Zenn = CDec(lRowKyaku("ZW_KYAKU"))
         End If
 
         Key(0) = mRow("TENPO")

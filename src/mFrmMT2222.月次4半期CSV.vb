@@ -9,7 +9,6 @@ Partial Public Class mFrmMT2222
         ' cleared here. Every branch appends exactly one field, so the column positions stay fixed
         ' whichever branch runs.
         Dim Kyaku_count As Decimal
-        Dim Kyaku_count_zen As Decimal
         Dim Tdata(1) As Object
         Dim Ndata(0) As Object
 
@@ -72,13 +71,11 @@ Partial Public Class mFrmMT2222
         If Kei_Row Is Nothing Then
             mstrData = mstrData & "0" & ","
             Kyaku_count = CDec(0)
-            Kyaku_count_zen = CDec(0)
         Else
             ' This is the same lookup as above, repeated. Kyaku_count is reused for the share and
             ' for sales per customer.
             mstrData = mstrData & CDec(Kei_Row.Item("M_KYAKU")) & ","
             Kyaku_count = CDec(Kei_Row.Item("M_KYAKU"))
-            Kyaku_count_zen = CDec(Kei_Row.Item("ZM_KYAKU"))
         End If
 
 
@@ -181,7 +178,6 @@ Partial Public Class mFrmMT2222
         ' This mirrors the monthly method with the K_ and ZK_ columns in place of M_ and ZM_. Both
         ' must append the same fields in the same order.
         Dim Kyaku_count As Decimal
-        Dim Kyaku_count_zen As Decimal
         Dim Tdata(1) As Object
         Dim Ndata(0) As Object
         mstrData = mstrData & mRow("K_KOSU").ToString & ","
@@ -230,11 +226,9 @@ Partial Public Class mFrmMT2222
         If Kei_Row Is Nothing Then
             mstrData = mstrData & "0" & ","
             Kyaku_count = CDec(0)
-            Kyaku_count_zen = CDec(0)
         Else
             mstrData = mstrData & CDec(Kei_Row.Item("K_KYAKU")) & ","
             Kyaku_count = CDec(Kei_Row.Item("K_KYAKU"))
-            Kyaku_count_zen = CDec(Kei_Row.Item("ZK_KYAKU"))
         End If
 
 

@@ -127,11 +127,6 @@ Partial Public Class mFrmMT2222
     ''' </remarks>
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
 
-        Dim intI As Integer
-        Dim intJ As Integer
-
-        intI = e
-
     End Sub
 
 #End Region
@@ -144,9 +139,6 @@ Partial Public Class mFrmMT2222
     ''' <remarks>
     ''' </remarks>
     Public Sub gFrmプリント範囲_ShownGo()
-
-        Dim objSname As clsSNAME.mclsSNAME
-        Dim intCnt As Integer
 
         With gobjSname
             .mintKaisya = gintIni会社
@@ -174,9 +166,6 @@ Partial Public Class mFrmMT2222
     ''' <remarks>
     ''' </remarks>
     Public Sub gFrmプリント範囲_Disp_New_Go()
-
-        Dim intI As Integer
-        Dim intJ As Integer
 
         'FROMの日付
         With gobj日付管理
@@ -223,12 +212,6 @@ Partial Public Class mFrmMT2222
     ''' </remarks>
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
 
-        Dim objFprint As Frmプリント範囲.mFrmプリント範囲
-        Dim intI As Integer
-
-        objFprint = gFrmプリント範囲
-        intI = e
-
     End Sub
 
 #End Region
@@ -243,7 +226,6 @@ Partial Public Class mFrmMT2222
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
 
         Dim intI As Integer
-        Dim objFprint As Frmプリント範囲.mFrmプリント範囲
 
         If gFrmプリント範囲 Is Nothing Then
             Exit Sub
@@ -436,10 +418,6 @@ Partial Public Class mFrmMT2222
 
     Private Sub subＣＳＶ書出処理()
 
-        Dim strFileName As String
-        Dim intCover As Integer
-        Dim objCommDB As clsCommDB.mclsCommDB
-
         With gobjCommDB
             If .FncGET_MSG(26, 26) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -463,12 +441,9 @@ Partial Public Class mFrmMT2222
 
         Call gobjCommDB.pfcCSV_Write_Main()
 
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
-        intCover = gobjCommDB.mintCSV_Write_Status
-
         ' Only status 0 writes anything. Each other status shows its own message and leaves the
         ' file alone.
-        Select Case intCover
+        Select Case gobjCommDB.mintCSV_Write_Status
             Case 0
                 ' The order is fixed: the program line, then the period title, then the column
                 ' header, then the rows.
@@ -511,7 +486,6 @@ Partial Public Class mFrmMT2222
 
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End Select
-        objCommDB = Nothing
 
     End Sub
 
@@ -613,20 +587,8 @@ Partial Public Class mFrmMT2222
 
     Private Function fncCSV_Write_Item() As Boolean
 
-        Dim intRecCnt As Integer
         Dim intLoopIndex As Integer
-        Dim inttest As Integer
-        Dim intCount As Integer
-        Dim intCount2 As Integer
-        Dim intCount3 As Integer
-        Dim intCountSub As Integer
-        Dim strMsg(0) As String
-        Dim strTitle(0) As String
-        Dim strButton(0) As String
-        Dim intCnt As Integer
-        Dim strWriteData As String
 
-        intRecCnt = gdtbMain.Columns.Count
         intLoopIndex = 0
 
         'Set Max
