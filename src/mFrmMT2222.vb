@@ -287,7 +287,7 @@ Partial Public Class mFrmMT2222
 
             ' Element 0 of gudt項目Data supplies the title. The window caption removes both
             ' full-width and half-width spaces from it, while the header keeps it unchanged.
-            gHeaderTitle = gudt項目Data(0).mstrMemo1.TrimEnd
+            gHeaderTitle = gudt項目Data(enmKoumoku.Title).mstrMemo1.TrimEnd
             .Text = gstrPGMID & Replace(Replace(gHeaderTitle, "　", ""), " ", "")
             ' ''ヘッダーの設定
             .CntHP.mcntHP_Init()

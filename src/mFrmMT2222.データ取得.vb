@@ -250,7 +250,7 @@ Partial Public Class mFrmMT2222
             mdecRec_Cnt = 0
             ' Flag 1 loads the master for every report code from 0 to 9999. Flag 2 limits it to
             ' the entered report range. With any other flag the master is not loaded.
-            If gudt項目Data(0).mintFlag = 1 Then
+            If gudt項目Data(enmKoumoku.Title).mintFlag = 1 Then
 
                 '開始から終了の店舗のＳＮＡＭＥマスターを取得する
                 gobjSname.mintKaisya = gintIni会社
@@ -268,7 +268,7 @@ Partial Public Class mFrmMT2222
                 End If
 
             End If
-            If gudt項目Data(0).mintFlag = 2 Then
+            If gudt項目Data(enmKoumoku.Title).mintFlag = 2 Then
 
                 '開始から終了の店舗のＳＮＡＭＥマスターを取得する
                 gobjSname.mintKaisya = gintIni会社

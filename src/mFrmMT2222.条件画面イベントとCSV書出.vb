@@ -34,7 +34,7 @@ Partial Public Class mFrmMT2222
             ' Item 16 keeps its FROM/TO initial values as text in mstrInitFrom/mstrInitTo. Only
             ' the TO value is trimmed. Every other item parses them with CLng into
             ' mlngInitFrom/mlngInitTo.
-            If (intI = 16) Then '特別処理
+            If (intI = enmKoumoku.Hinn) Then '特別処理
                 .mstrInitFrom = strData(13) 'FROM初期値
                 .mstrInitTo = strData(14).Trim 'TO初期値
             Else
@@ -187,7 +187,7 @@ Partial Public Class mFrmMT2222
             ' When gintIni処理店舗 is 99999, the first focus depends on item 1's flag. Any other value
             ' goes straight to txt日付From.
             If gintIni処理店舗 = 99999 Then
-                If .gudt項目Data(1).mintFlag = 1 Then
+                If .gudt項目Data(enmKoumoku.tenpo).mintFlag = 1 Then
                     .txt店舗From.Focus()
                 Else
                     .txt年月日From.Focus()

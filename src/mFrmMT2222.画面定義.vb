@@ -128,7 +128,7 @@ Partial Public Class mFrmMT2222
         Dim strName() As String
 
         'デバッグ用
-        gudt項目Data(0).mintHome = 14
+        gudt項目Data(enmKoumoku.Title).mintHome = 14
 
         'Titleの項目定義をデータに反映
         strName = Split(mXml画面定義.Xmlタイトル, ",")
