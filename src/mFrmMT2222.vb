@@ -255,7 +255,7 @@ Partial Public Class mFrmMT2222
 
     End Sub
     Private Sub FrmMT2222_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
-        Dim mintCnt As Integer
+        Dim intCnt As Integer
 
         With gFrmプリント範囲
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo
@@ -369,9 +369,9 @@ Partial Public Class mFrmMT2222
             .CntFP.mcntFPcolFColor(17) = System.Drawing.Color.Black
             '// 2018/12/04 ADD END
 
-            For mintCnt = 1 To 24
-                .Fkey(mintCnt) = .CntFP.mcntFPintF_FUNC(mintCnt)
-            Next mintCnt
+            For intCnt = 1 To 24
+                .Fkey(intCnt) = .CntFP.mcntFPintF_FUNC(intCnt)
+            Next intCnt
             .CntFP.cntsubFP_Disp(1)
             .mblnChk_Cancel = False
             ' The staff number is shown zero-padded here, replacing the "####0" form set earlier.

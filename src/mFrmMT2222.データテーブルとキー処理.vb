@@ -81,15 +81,15 @@ Partial Public Class mFrmMT2222
         ' instance.
         gdtbMain.Clear()
 
-        Dim gcol(1) As DataColumn
+        Dim colKey(1) As DataColumn
 
-        gcol(0) = gdtbMain.Columns.Add("TENPO", GetType(System.Int32))
-        gcol(1) = gdtbMain.Columns.Add("KYKSO", GetType(System.Int32))
+        colKey(0) = gdtbMain.Columns.Add("TENPO", GetType(System.Int32))
+        colKey(1) = gdtbMain.Columns.Add("KYKSO", GetType(System.Int32))
         gdtbMain.Columns("TENPO").DefaultValue = 0
         gdtbMain.Columns("KYKSO").DefaultValue = 0
         ' With the two-part key, Rows.Find takes a (store, segment) pair and Rows.Add throws
         ' ConstraintException on a repeated pair. Callers must Find before inserting.
-        gdtbMain.PrimaryKey = gcol
+        gdtbMain.PrimaryKey = colKey
         gdtbMain.Columns.Add("NAME", GetType(System.String))
         gdtbMain.Columns("NAME").DefaultValue = ""
 
@@ -118,13 +118,13 @@ Partial Public Class mFrmMT2222
 
         gdtbkyaku.Clear()
 
-        Dim gcol(1) As DataColumn
+        Dim colKey(1) As DataColumn
 
-        gcol(0) = gdtbkyaku.Columns.Add("TENPO", GetType(System.Int32))
-        gcol(1) = gdtbkyaku.Columns.Add("KYKSO", GetType(System.Int32))
+        colKey(0) = gdtbkyaku.Columns.Add("TENPO", GetType(System.Int32))
+        colKey(1) = gdtbkyaku.Columns.Add("KYKSO", GetType(System.Int32))
         gdtbkyaku.Columns("TENPO").DefaultValue = 0
         gdtbkyaku.Columns("KYKSO").DefaultValue = 0
-        gdtbkyaku.PrimaryKey = gcol
+        gdtbkyaku.PrimaryKey = colKey
         gdtbkyaku.Columns.Add("D_KYAKU", GetType(System.Decimal))
         gdtbkyaku.Columns("D_KYAKU").DefaultValue = 0
         gdtbkyaku.Columns.Add("ZD_KYAKU", GetType(System.Decimal))
@@ -137,11 +137,11 @@ Partial Public Class mFrmMT2222
 
         gdtbTenpoTotal.Clear()
 
-        Dim gcol(0) As DataColumn
+        Dim colKey(0) As DataColumn
 
-        gcol(0) = gdtbTenpoTotal.Columns.Add("TENPO", GetType(System.Int32))
+        colKey(0) = gdtbTenpoTotal.Columns.Add("TENPO", GetType(System.Int32))
         gdtbTenpoTotal.Columns("TENPO").DefaultValue = 0
-        gdtbTenpoTotal.PrimaryKey = gcol
+        gdtbTenpoTotal.PrimaryKey = colKey
         gdtbTenpoTotal.Columns.Add("D_KOSU", GetType(System.Decimal))
         gdtbTenpoTotal.Columns("D_KOSU").DefaultValue = 0
         gdtbTenpoTotal.Columns.Add("D_URKEI", GetType(System.Decimal))
@@ -171,12 +171,12 @@ Partial Public Class mFrmMT2222
 
         gdtbKyakusou.Clear()
 
-        Dim gcol(0) As DataColumn
+        Dim colKey(0) As DataColumn
 
         ' The segment code key is Int64, unlike the Int32 keys of the other tables.
-        gcol(0) = gdtbKyakusou.Columns.Add("CD", GetType(System.Int64))
+        colKey(0) = gdtbKyakusou.Columns.Add("CD", GetType(System.Int64))
         gdtbKyakusou.Columns("CD").DefaultValue = 0
-        gdtbKyakusou.PrimaryKey = gcol
+        gdtbKyakusou.PrimaryKey = colKey
 
         gdtbKyakusou.Columns.Add("NM", GetType(System.String))
         gdtbKyakusou.Columns("NM").DefaultValue = ""
@@ -337,8 +337,8 @@ Partial Public Class mFrmMT2222
     End Function
 
     Private Sub sub客数取得_Main(ByVal int期間 As Integer)
-        Dim lngLOOP As Integer
-        Dim lngCOUNT As Integer
+        Dim intLOOP As Integer
+        Dim intCOUNT As Integer
 
         With gFrm集計明細
             .sub取得_new()   'データ取得パラメータ初期化
@@ -362,17 +362,17 @@ Partial Public Class mFrmMT2222
 
             .ShowDialog()
 
-            lngCOUNT = .gudtOutTable_1.Rows.Count '取得されたデータ数
+            intCOUNT = .gudtOutTable_1.Rows.Count '取得されたデータ数
 
             'データセットテーブルに書き込む処理
-            For lngLOOP = 0 To lngCOUNT - 1
+            For intLOOP = 0 To intCOUNT - 1
                 '客層別・店別客層計を一括処理で書き込まれます
-                Call subdtbDataTable_To_dtbKyaku(int期間, 1, .gudtOutTable_1.Rows(lngLOOP))
+                Call subdtbDataTable_To_dtbKyaku(int期間, 1, .gudtOutTable_1.Rows(intLOOP))
                 ' Each fetched row is written twice. The first write goes under its own
                 ' segment, the second under the 9999 segment total. Example: store 12, segment
                 ' 3, 40 customers, with both flags on, adds 40 to (12,3), (99999,3), (12,9999)
                 ' and (99999,9999).
-                Call subdtbDataTable_To_dtbKyaku(int期間, 2, .gudtOutTable_1.Rows(lngLOOP))
+                Call subdtbDataTable_To_dtbKyaku(int期間, 2, .gudtOutTable_1.Rows(intLOOP))
             Next
         End With
 

@@ -13,9 +13,9 @@ Partial Public Class mFrmMT2222
     Private Sub sub部門_範囲_To_集計()
         Dim i As Integer
         Dim j As Integer
-        Dim maxflr As Integer
+        Dim intCnt As Integer
 
-        maxflr = gFrmプリント範囲.gFrm部門選択.mintBumon_Max
+        intCnt = gFrmプリント範囲.gFrm部門選択.mintBumon_Max
 
         With gFrm集計明細
             j = -1
@@ -29,10 +29,10 @@ Partial Public Class mFrmMT2222
             .mintBUMON_Free_MAX = 0
             .mblnBumonFree = True
 
-            ' Only the first maxflr entries of the selection list are scanned. Selected codes are
+            ' Only the first intCnt entries of the selection list are scanned. Selected codes are
             ' copied in list order. For example, if entries 0 and 2 of three are selected, the
             ' array becomes their two codes and the count is 2.
-            For i = 0 To maxflr - 1
+            For i = 0 To intCnt - 1
                 If gFrmプリント範囲.gFrm部門選択.mudtBUMON_SET(i).blnBSEL = True Then
                     j = j + 1
                     ' The count is always kept equal to the array length, j + 1.
@@ -54,9 +54,9 @@ Partial Public Class mFrmMT2222
     Private Sub sub仕入先_範囲_To_集計()
         Dim i As Integer
         Dim j As Integer
-        Dim maxflr As Integer
+        Dim intCnt As Integer
 
-        maxflr = gFrmプリント範囲.gFrm仕入選択.mintSiire_Max
+        intCnt = gFrmプリント範囲.gFrm仕入選択.mintSiire_Max
 
         With gFrm集計明細
             j = -1
@@ -66,7 +66,7 @@ Partial Public Class mFrmMT2222
             .mintSIIRE_Free_MAX = 0
             .mblnSiireFree = True
 
-            For i = 0 To maxflr - 1
+            For i = 0 To intCnt - 1
                 If gFrmプリント範囲.gFrm仕入選択.mudtSiire_SET(i).blnSEL = True Then
                     j = j + 1
                     .mintSIIRE_Free_MAX = j + 1
@@ -87,9 +87,9 @@ Partial Public Class mFrmMT2222
     Private Sub subメーカー_範囲_To_集計()
         Dim i As Integer
         Dim j As Integer
-        Dim maxflr As Integer
+        Dim intCnt As Integer
 
-        maxflr = gFrmプリント範囲.gFrmメーカー選択.mintmaker_Max
+        intCnt = gFrmプリント範囲.gFrmメーカー選択.mintmaker_Max
 
         With gFrm集計明細
             j = -1
@@ -99,7 +99,7 @@ Partial Public Class mFrmMT2222
             .mintMAKER_Free_MAX = 0
             .mblnMakerFree = True
 
-            For i = 0 To maxflr - 1
+            For i = 0 To intCnt - 1
                 If gFrmプリント範囲.gFrmメーカー選択.mudtmaker_SET(i).blnSEL = True Then
                     j = j + 1
                     .mintMAKER_Free_MAX = j + 1
@@ -120,9 +120,9 @@ Partial Public Class mFrmMT2222
     Private Sub sub季節_範囲_To_集計()
         Dim i As Integer
         Dim j As Integer
-        Dim maxflr As Integer
+        Dim intCnt As Integer
 
-        maxflr = gFrmプリント範囲.gFrm季節選択.mintKisetu_Max
+        intCnt = gFrmプリント範囲.gFrm季節選択.mintKisetu_Max
 
         With gFrm集計明細
             j = -1
@@ -132,7 +132,7 @@ Partial Public Class mFrmMT2222
             .mintKISETU_Free_MAX = 0
             .mblnKisetuFree = True
 
-            For i = 0 To maxflr - 1
+            For i = 0 To intCnt - 1
                 If gFrmプリント範囲.gFrm季節選択.mudtKISETU_SET(i).blnSEL = True Then
                     j = j + 1
                     .mintKISETU_Free_MAX = j + 1

@@ -9,7 +9,7 @@ Partial Public Class mFrmMT2222
     ''' </summary>
     Public Sub sub年次CSVﾃﾞｰﾀ設定()
 
-        Dim decYKaikinKyaku As Decimal
+        Dim decKyaku As Decimal
         ' Rows.Find takes key values in primary key column order, so index 0 is TENPO and index 1
         ' is KYKSO.
         Dim Key() As Object = New Object(1) {}
@@ -42,7 +42,7 @@ Partial Public Class mFrmMT2222
                 '小数第二位以下は切捨
                 変換後 = CDec(mRow.Item("Y_KOSU")) / CDec(ＴＲ.Item("Y_KYAKU")) * 10
                 変換後小数第一位切捨 = Fix(変換後)
-                変換後 = CDec(変換後小数第一位切捨 / 10)
+                変換後 = 変換後小数第一位切捨 / 10
                 mstrData = mstrData & Format(変換後, "#######0.0") & ","
 
             End If
@@ -81,12 +81,12 @@ Partial Public Class mFrmMT2222
         ＴＲ = gdtbkyaku.Rows.Find(Key)
         If ＴＲ Is Nothing Then
             mstrData = mstrData & "0" & ","
-            decYKaikinKyaku = 0
+            decKyaku = 0
         Else
             mstrData = mstrData & CDec(ＴＲ.Item("Y_KYAKU")) & ","
             ' This assignment relies on implicit Object to Decimal conversion, so the column must
             ' hold a number.
-            decYKaikinKyaku = ＴＲ.Item("Y_KYAKU")
+            decKyaku = ＴＲ.Item("Y_KYAKU")
 
         End If
 
@@ -100,12 +100,12 @@ Partial Public Class mFrmMT2222
         If ＴＲ Is Nothing Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            If decYKaikinKyaku = 0 Or _
+            If decKyaku = 0 Or _
                CDec(ＴＲ.Item("Y_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "###0.00") & ","
 
             Else
-                mstrData = mstrData & Format(decYKaikinKyaku / CDec(ＴＲ.Item("Y_KYAKU")) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(decKyaku / CDec(ＴＲ.Item("Y_KYAKU")) * 100, "###0.00") & ","
 
 
             End If
@@ -137,12 +137,12 @@ Partial Public Class mFrmMT2222
         '客数あたりの売上額
         '売上額÷客数
         If CDec(mRow.Item("Y_URKEI")) = 0 Or _
-           decYKaikinKyaku = 0 Then
+           decKyaku = 0 Then
 
             mstrData = mstrData & "0" & ","
         Else
             ' Fix truncates toward zero. For example, 125000 / 48 = 2604.16 gives 2604.
-            mstrData = mstrData & Fix(CDec(mRow.Item("Y_URKEI")) / decYKaikinKyaku) & ","
+            mstrData = mstrData & Fix(CDec(mRow.Item("Y_URKEI")) / decKyaku) & ","
 
 
         End If
@@ -249,7 +249,7 @@ Partial Public Class mFrmMT2222
     ''' </summary>
     Public Sub sub期間CSVﾃﾞｰﾀ設定()
 
-        Dim decYKaikinKyaku As Decimal
+        Dim decKyaku As Decimal
         Dim Key() As Object = New Object(1) {}
         Dim Key_N() As Object = New Object(0) {}
         Dim ＴＲ As DataRow
@@ -276,7 +276,7 @@ Partial Public Class mFrmMT2222
                 '小数第二位以下は切捨
                 変換後 = CDec(mRow.Item("KK_KOSU")) / CDec(ＴＲ.Item("KK_KYAKU")) * 10
                 変換後小数第一位切捨 = Fix(変換後)
-                変換後 = CDec(変換後小数第一位切捨 / 10)
+                変換後 = 変換後小数第一位切捨 / 10
                 mstrData = mstrData & Format(変換後, "#######0.0") & ","
 
             End If
@@ -310,10 +310,10 @@ Partial Public Class mFrmMT2222
         ＴＲ = gdtbkyaku.Rows.Find(Key)
         If ＴＲ Is Nothing Then
             mstrData = mstrData & "0" & ","
-            decYKaikinKyaku = 0
+            decKyaku = 0
         Else
             mstrData = mstrData & CDec(ＴＲ.Item("KK_KYAKU")) & ","
-            decYKaikinKyaku = ＴＲ.Item("KK_KYAKU")
+            decKyaku = ＴＲ.Item("KK_KYAKU")
 
         End If
 
@@ -325,12 +325,12 @@ Partial Public Class mFrmMT2222
         If ＴＲ Is Nothing Then
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            If decYKaikinKyaku = 0 Or _
+            If decKyaku = 0 Or _
                CDec(ＴＲ.Item("KK_KYAKU")) = 0 Then
                 mstrData = mstrData & Format(0, "###0.00") & ","
 
             Else
-                mstrData = mstrData & Format(decYKaikinKyaku / CDec(ＴＲ.Item("KK_KYAKU")) * 100, "###0.00") & ","
+                mstrData = mstrData & Format(decKyaku / CDec(ＴＲ.Item("KK_KYAKU")) * 100, "###0.00") & ","
             End If
         End If
 
@@ -361,11 +361,11 @@ Partial Public Class mFrmMT2222
         '客数あたりの売上額
         '売上額÷客数
         If CDec(mRow.Item("KK_URKEI")) = 0 Or _
-           decYKaikinKyaku = 0 Then
+           decKyaku = 0 Then
 
             mstrData = mstrData & "0" & ","
         Else
-            mstrData = mstrData & Fix(CDec(mRow.Item("KK_URKEI")) / decYKaikinKyaku) & ","
+            mstrData = mstrData & Fix(CDec(mRow.Item("KK_URKEI")) / decKyaku) & ","
 
         End If
 

@@ -221,7 +221,7 @@ Partial Public Class mFrmMT2222
     ''' columns in the same order.
     ''' </summary>
     Public Sub sub週CSVﾃﾞｰﾀ設定()
-        Dim lecURI_Taisyo As Decimal
+        Dim ldecURI_Taisyo As Decimal
         Dim Key(1) As Object
         Dim keyTenpo(0) As Object
         Dim lRowKyaku As DataRow
@@ -273,10 +273,10 @@ Partial Public Class mFrmMT2222
         lRowKyaku = gdtbkyaku.Rows.Find(Key)
         If lRowKyaku Is Nothing Then                                        '変数部分なし
             mstrData = mstrData & "0,"
-            lecURI_Taisyo = 0
+            ldecURI_Taisyo = 0
         Else
             mstrData = mstrData & CDec(lRowKyaku("W_KYAKU")) & ","
-            lecURI_Taisyo = CDec(lRowKyaku("W_KYAKU"))
+            ldecURI_Taisyo = CDec(lRowKyaku("W_KYAKU"))
         End If
 
         Key(0) = mRow("TENPO")
@@ -285,10 +285,10 @@ Partial Public Class mFrmMT2222
         If lRowKyaku Is Nothing Then                                        '変数部分なし
             mstrData = mstrData & Format(0, "###0.00") & ","
         Else
-            If lecURI_Taisyo = 0 Or CDec(lRowKyaku("W_KYAKU")) = 0 Then                '変数の値０
+            If ldecURI_Taisyo = 0 Or CDec(lRowKyaku("W_KYAKU")) = 0 Then                '変数の値０
                 mstrData = mstrData & Format(0, "###0.00") & ","
             Else
-                mstrData = mstrData & Format((lecURI_Taisyo / CDec(lRowKyaku("W_KYAKU"))) * 100, "###0.00") & ","
+                mstrData = mstrData & Format((ldecURI_Taisyo / CDec(lRowKyaku("W_KYAKU"))) * 100, "###0.00") & ","
             End If
         End If
 
@@ -307,10 +307,10 @@ Partial Public Class mFrmMT2222
 
         mstrData = mstrData & mRow("W_URKEI").ToString & ","
 
-        If CDec(mRow("W_URKEI")) = 0 Or lecURI_Taisyo = 0 Then                 '変数の値０
+        If CDec(mRow("W_URKEI")) = 0 Or ldecURI_Taisyo = 0 Then                 '変数の値０
             mstrData = mstrData & "0,"
         Else
-            mstrData = mstrData & Fix(CDec(mRow("W_URKEI")) / lecURI_Taisyo) & ","
+            mstrData = mstrData & Fix(CDec(mRow("W_URKEI")) / ldecURI_Taisyo) & ","
         End If
 
         If CDec(mRow("W_URKEI")) = 0 Or CDec(mRow("W_KOSU")) = 0 Then                 '変数の値０

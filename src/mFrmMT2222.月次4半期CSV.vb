@@ -29,14 +29,14 @@ Partial Public Class mFrmMT2222
         ElseIf CDec(mRow("M_KOSU")) = 0 Or CDec(Kei_Row.Item("M_KYAKU")) = 0 Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
         Else
-            Dim dblPER As Decimal = 0
-            Dim dblPER_FIX As Decimal = 0
+            Dim decPER As Decimal = 0
+            Dim decPER_FIX As Decimal = 0
             ' Items per customer is cut, not rounded, to one decimal: 257 items / 60 customers =
             ' 4.2833, times 10 = 42.83, Fix gives 42, divided by 10 gives 4.2.
-            dblPER = (CDec(mRow("M_KOSU")) / CDec(Kei_Row.Item("M_KYAKU"))) * 10
-            dblPER_FIX = Fix(dblPER)
-            dblPER = dblPER_FIX / 10
-            mstrData = mstrData & Format(dblPER, "#######0.0") & ","
+            decPER = (CDec(mRow("M_KOSU")) / CDec(Kei_Row.Item("M_KYAKU"))) * 10
+            decPER_FIX = Fix(decPER)
+            decPER = decPER_FIX / 10
+            mstrData = mstrData & Format(decPER, "#######0.0") & ","
         End If
 
         Ndata(0) = mRow("TENPO")             '今回キーの店、条件項目をセット
@@ -70,7 +70,7 @@ Partial Public Class mFrmMT2222
 
         If Kei_Row Is Nothing Then
             mstrData = mstrData & "0" & ","
-            Kyaku_count = CDec(0)
+            Kyaku_count = 0
         Else
             ' This is the same lookup as above, repeated. Kyaku_count is reused for the share and
             ' for sales per customer.
@@ -191,14 +191,14 @@ Partial Public Class mFrmMT2222
         ElseIf CDec(mRow("K_KOSU")) = 0 Or CDec(Kei_Row.Item("K_KYAKU")) = 0 Then
             mstrData = mstrData & Format(0, "#######0.0") & ","
         Else
-            Dim dblPER As Decimal = 0
-            Dim dblPER_FIX As Decimal = 0
+            Dim decPER As Decimal = 0
+            Dim decPER_FIX As Decimal = 0
             ' Same one-decimal cut as the monthly items per customer. For example, 95 / 40 =
             ' 2.375, times 10 = 23.75, Fix gives 23, so the result is 2.3.
-            dblPER = (CDec(mRow("K_KOSU")) / CDec(Kei_Row.Item("K_KYAKU"))) * 10
-            dblPER_FIX = Fix(dblPER)
-            dblPER = dblPER_FIX / 10
-            mstrData = mstrData & Format(dblPER, "#######0.0") & ","
+            decPER = (CDec(mRow("K_KOSU")) / CDec(Kei_Row.Item("K_KYAKU"))) * 10
+            decPER_FIX = Fix(decPER)
+            decPER = decPER_FIX / 10
+            mstrData = mstrData & Format(decPER, "#######0.0") & ","
         End If
 
         Ndata(0) = mRow("TENPO")             '今回キーの店、条件項目をセット
@@ -225,7 +225,7 @@ Partial Public Class mFrmMT2222
 
         If Kei_Row Is Nothing Then
             mstrData = mstrData & "0" & ","
-            Kyaku_count = CDec(0)
+            Kyaku_count = 0
         Else
             mstrData = mstrData & CDec(Kei_Row.Item("K_KYAKU")) & ","
             Kyaku_count = CDec(Kei_Row.Item("K_KYAKU"))
