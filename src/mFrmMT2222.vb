@@ -254,7 +254,7 @@ Partial Public Class mFrmMT2222
 
 
     End Sub
-    Private Sub FrmMT2222_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub mFrmMT2222_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
         Dim intCnt As Integer
 
         With gFrmプリント範囲
